@@ -104,6 +104,14 @@ Public Class Form1
     ''' True only while Undo or Redo writes a cell.
     ''' </summary>
     Dim IsUndoRedoOperation As Boolean = False
+    ''' <summary>
+    ''' Cells whose correct letter the player has already been scored for.
+    ''' </summary>
+    Dim ScoredCells As New HashSet(Of TextBox)
+    ''' <summary>
+    ''' The cell a letter is being typed into, from Cell_KeyPress until the key is released.
+    ''' </summary>
+    Dim TypedCell As TextBox = Nothing
 
 
     Dim LastCellValue As String = ""
@@ -190,12 +198,9 @@ Public Class Form1
         cmbDifficulty.Items.Add("Hard")
 
         ' Setting SelectedIndex raises cmbDifficulty_SelectedIndexChanged. That calls
-        ' SetDifficulty(Hard), which sets a 15 x 15 grid and 75 points before the first puzzle is
-        ' generated.
+        ' SetDifficulty(Hard), which sets a 15 x 15 grid and 75 points, then deals the first puzzle
+        ' and starts the clock.
         cmbDifficulty.SelectedIndex = 2
-
-        GenerateRandomPuzzle()
-        StartPuzzleTimer()
         lblScore.Text = "Score: " & Score
         lblMode.Text = "Mode: Across"
         lblStars.Text = "Rating: ☆☆☆☆☆"
@@ -351,6 +356,7 @@ Public Class Form1
     Private Sub Cell_KeyPress(sender As Object, e As KeyPressEventArgs)
         If Char.IsLetter(e.KeyChar) Then
             e.KeyChar = Char.ToUpper(e.KeyChar)
+            TypedCell = DirectCast(sender, TextBox)
         ElseIf Not Char.IsControl(e.KeyChar) Then
             e.Handled = True
         End If
@@ -376,7 +382,7 @@ Public Class Form1
 
         For r As Integer = 0 To GRID_SIZE - 1
             For c As Integer = 0 To GRID_SIZE - 1
-                If Solution(r, c) = "#" Then Continue For
+                If Not IsFilledCell(r, c) Then Continue For
 
                 Dim cellText As String = Cells(r, c).Text.Trim().ToUpper()
 
@@ -403,6 +409,7 @@ Public Class Form1
                 End If
 
                 SaveDailyChallenge()
+                LastDailyCompletion = Date.Today
                 MessageBox.Show("Daily Challenge Complete!" & Environment.NewLine &
                     "+" & DAILY_CHALLENGE_BONUS & " Bonus Points")
                 DailyChallengeMode = False
@@ -451,7 +458,6 @@ Public Class Form1
                 End If
 
                 CurrentPlayer.HintsUsed += HintsUsed
-                CurrentPlayer.GamesPlayed += 1
 
                 SaveProfiles()
             End If
@@ -486,7 +492,7 @@ Public Class Form1
 
         For r As Integer = 0 To GRID_SIZE - 1
             For c As Integer = 0 To GRID_SIZE - 1
-                If Solution(r, c) = "#"c Then Continue For
+                If Not IsFilledCell(r, c) Then Continue For
 
                 If Cells(r, c).Text.Trim().ToUpper() <> Solution(r, c).ToString() Then
                     wrongCells.Add(New Point(c, r))
@@ -719,7 +725,6 @@ Public Class Form1
             DeductPoints(INCORRECT_WORD_PENALTY)
             MessageBox.Show("Some letters are incorrect in this word." & Environment.NewLine &
                 "-" & INCORRECT_WORD_PENALTY & " points")
-            MessageBox.Show("Some letters are incorrect in this word.")
         End If
 
 
@@ -817,9 +822,8 @@ Public Class Form1
         If enteredLetter = Solution(row, col) Then
             box.BackColor = Color.LightGreen
 
-            If box.Tag Is Nothing Then
+            If box Is TypedCell AndAlso ScoredCells.Add(box) Then
                 AddPoints(CORRECT_LETTER_POINTS)
-                box.Tag = "Scored"
 
                 If CurrentPlayer IsNot Nothing Then
                     CurrentPlayer.TotalLettersCorrect += 1
@@ -872,8 +876,9 @@ Public Class Form1
 
     Private Sub Cell_KeyUp(sender As Object, e As KeyEventArgs)
         Dim box As TextBox = DirectCast(sender, TextBox)
+        TypedCell = Nothing
 
-        If box.Text.Length <> 1 Then Exit Sub
+        If box.Text.Length <> 1 OrElse e.KeyCode < Keys.A OrElse e.KeyCode > Keys.Z Then Exit Sub
 
         Dim row As Integer = -1
         Dim col As Integer = -1
@@ -949,6 +954,8 @@ Public Class Form1
                 MoveToCell(row, col - 1, 0, -1)
             Case Keys.Right
                 MoveToCell(row, col + 1, 0, 1)
+            Case Else
+                Exit Sub
         End Select
 
         e.SuppressKeyPress = True
@@ -2068,7 +2075,7 @@ Public Class Form1
     End Sub
 
     Private Sub LoginPlayer()
-        Name = "fenlevex"
+        Name = InputBox("Enter your name:", "Player Login", "Player")
         If Name.Trim() = "" Then Exit Sub
 
         ' Names match without regard to case, so among names that differ only in case the first
@@ -2108,7 +2115,7 @@ Public Class Form1
     "Best Score: " & CurrentPlayer.BestScore & Environment.NewLine &
     "Average Score: " & avgScore & Environment.NewLine &
     "Best Time: " & CurrentPlayer.BestTime &
-    " secDifficulty: " & CurrentDifficulty.ToString() & Environment.NewLine & Environment.NewLine &
+    " sec" & Environment.NewLine & "Difficulty: " & CurrentDifficulty.ToString() & Environment.NewLine & Environment.NewLine &
     "Hints Used: " & CurrentPlayer.HintsUsed
 )
 
@@ -2171,9 +2178,8 @@ Public Class Form1
     "Correct Letters: " & CurrentPlayer.TotalLettersCorrect & Environment.NewLine &
     "Correct Words: " & CurrentPlayer.TotalWordsCorrect & Environment.NewLine &
     "Hints Used: " & CurrentPlayer.HintsUsed & Environment.NewLine &
-    "Daily Challenges Completed: " &
-    "Difficulty: " & CurrentDifficulty.ToString() & Environment.NewLine &
-    CurrentPlayer.DailyChallengesCompleted,
+    "Daily Challenges Completed: " & CurrentPlayer.DailyChallengesCompleted & Environment.NewLine &
+    "Difficulty: " & CurrentDifficulty.ToString(),
     "Player Statistics"
 )
     End Sub
@@ -2390,6 +2396,7 @@ Public Class Form1
                 SetDifficulty(DifficultyLevel.Hard)
 
         End Select
+        btnRandomPuzzle_Click(sender, e)
     End Sub
 
     Private Sub btnSaveGame_Click(sender As Object, e As EventArgs) Handles btnSaveGame.Click
@@ -2579,6 +2586,8 @@ Public Class Form1
         'Rebuild Board
         GenerateClueNumbers()
         CreateBoard()
+        LoadCluesFromWords()
+        LoadCategories()
 
         ' Restore Player Input
         section = ""
