@@ -83,7 +83,10 @@ Public NotInheritable Class Game
             First(Function(m) m.Name = name AndAlso m.GetParameters().Length = args.Length).Invoke(Form, args)
     End Function
 
+    ''' <summary>Clicks a button; like the mouse, this takes the focus from the board first.</summary>
     Public Sub Click(button As String)
+        Form.Activate()
+        Field(Of Button)("_" & button).Focus()
         Field(Of Button)("_" & button).PerformClick()
         Application.DoEvents()
     End Sub

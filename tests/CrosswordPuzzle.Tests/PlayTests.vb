@@ -167,8 +167,9 @@ Public Class PlayTests
     Public Sub RevealWordFillsOneUnfinishedWord()
         Using game As New Game()
             game.Click("btnWordHint")
-            Dim word = game.Words.Single(Function(w) Game.CellsOf(w).All(Function(p) game.Cell(p).BackColor = Color.LightYellow))
+            Dim word = game.Words.Single(Function(w) Game.CellsOf(w).All(Function(p) game.Cell(p).Text <> ""))
             Assert.Equal(word.Word.Word, String.Concat(Game.CellsOf(word).Select(Function(p) game.Cell(p).Text)))
+            Assert.All(Game.CellsOf(word), Sub(p) Assert.Equal(Color.LightYellow, game.Cell(p).BackColor))
             Assert.Equal(55, game.Score)
             Assert.Equal("Hint used (1/3): Revealed word '" & word.Word.Word & "' (-20 points). Score: 55", game.Shown.Last())
         End Using
