@@ -130,6 +130,8 @@ short|line
             Dim word = Game.CellsOf(game.Words(0))
             game.Cell(word(0)).Text = "Q"
             game.Click("btnHint")
+            ' Stopped, so that no tick falls while the Save dialog is open.
+            game.Field(Of Timer)("PuzzleTimer").Stop()
             game.SetField("ElapsedSeconds", 65)
             Dim board = Enumerable.Range(0, 225).Select(Function(i) game.Cells(i \ 15, i Mod 15)?.Text).ToList()
             Dim clues = game.Clues
@@ -161,6 +163,7 @@ short|line
         Dim records = String.Join(Environment.NewLine, Enumerable.Range(1, 10).Select(Function(i) "P" & i & "|" & 10 * i))
         Using game As New Game(files:={"besttimes.txt", records})
             game.FillSolution()
+            game.Field(Of Timer)("PuzzleTimer").Stop()
             game.SetField("ElapsedSeconds", 65)
             game.Answers.Enqueue("Fast")
             game.Click("btnCheck")
@@ -175,9 +178,13 @@ short|line
     <Fact>
     Public Sub DailyChallengePaysItsBonusOnceADay()
         Using game As New Game()
+            Dim watch = Stopwatch.StartNew()
             game.Click("btnDailyChallenge")
             Assert.Equal("Daily Challenge Started!" & Environment.NewLine & "Complete the puzzle within 15 minutes.", game.Shown.Last())
-            Assert.Equal("Daily: 15:00", game.Label("lblDailyTimer"))
+            ' The countdown started at 15:00 and runs while the message box is open.
+            Dim remaining = game.Field(Of Integer)("DailyChallengeSecondsRemaining")
+            Assert.InRange(remaining, 900 - CInt(Math.Ceiling(watch.Elapsed.TotalSeconds)), 900)
+            Assert.Equal("Daily: " & (remaining \ 60).ToString("00") & ":" & (remaining Mod 60).ToString("00"), game.Label("lblDailyTimer"))
             Assert.Equal(100, game.Score)
 
             game.FillSolution()
