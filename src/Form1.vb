@@ -284,10 +284,12 @@ Public Class Form1
     ''' <summary>
     ''' Rebuilds all board controls from Solution and ClueNumbers; run GenerateClueNumbers first or
     ''' no numbers appear. Cells are 32 px, so the 15-cell Hard grid needs 480 px and fits the 489
-    ''' px board panel.
+    ''' px board panel. The old board's undo history goes with it.
     ''' </summary>
     Private Sub CreateBoard()
         pnlBoard.Controls.Clear()
+        UndoStack.Clear()
+        RedoStack.Clear()
 
         Dim cellSize As Integer = 32
 
@@ -375,7 +377,7 @@ Public Class Form1
 
     ''' <summary>
     ''' Colours every letter cell green or red, and an empty cell counts as wrong. Only when every
-    ''' cell is right is the puzzle scored as complete.
+    ''' cell is right is the puzzle scored as complete, and only the first time.
     ''' </summary>
     Private Sub btnCheck_Click(sender As Object, e As EventArgs) Handles btnCheck.Click
         Dim isCorrect As Boolean = True
@@ -395,7 +397,7 @@ Public Class Form1
             Next
         Next
 
-        If isCorrect Then
+        If isCorrect AndAlso Not PuzzleCompleted Then
             Dim finalMinutes As Integer
             Dim finalSeconds As Integer
 
@@ -759,8 +761,8 @@ Public Class Form1
 
     ''' <summary>
     ''' Keeps the undo history and the cell colour in step with what the player typed. Tag holds the
-    ''' value the box had after its last recorded edit, and Cell_Enter resets it to the current
-    ''' text.
+    ''' value the box had after its last recorded edit, and Cell_Enter, Undo and Redo reset it to the
+    ''' current text.
     ''' </summary>
     Private Sub Cell_TextChanged(sender As Object, e As EventArgs)
         Dim box As TextBox = DirectCast(sender, TextBox)
@@ -876,9 +878,10 @@ Public Class Form1
 
     Private Sub Cell_KeyUp(sender As Object, e As KeyEventArgs)
         Dim box As TextBox = DirectCast(sender, TextBox)
+        Dim typedHere As Boolean = box Is TypedCell
         TypedCell = Nothing
 
-        If box.Text.Length <> 1 OrElse e.KeyCode < Keys.A OrElse e.KeyCode > Keys.Z Then Exit Sub
+        If Not typedHere OrElse box.Text.Length <> 1 Then Exit Sub
 
         Dim row As Integer = -1
         Dim col As Integer = -1
@@ -1211,7 +1214,8 @@ Public Class Form1
                 category = parts(5).Trim()
             End If
 
-            If word.Length > GRID_SIZE Then
+            If word.Length > GRID_SIZE OrElse row < 0 OrElse col < 0 OrElse
+                If(dir = Direction.Across, row >= GRID_SIZE OrElse col + word.Length > GRID_SIZE, col >= GRID_SIZE OrElse row + word.Length > GRID_SIZE) Then
                 MessageBox.Show("Skipped word '" & word & "' because it exceeds grid size.")
                 Continue For
             End If
@@ -1512,6 +1516,7 @@ Public Class Form1
             GenerateClueNumbers()
             CreateBoard()
             LoadCluesFromWords()
+            StartPuzzleTimer()
         End If
     End Sub
 
@@ -1981,6 +1986,7 @@ Public Class Form1
         DailyChallengeTimer.Start()
 
         GenerateDailyChallengePuzzle()
+        StartPuzzleTimer()
 
         Score = DAILY_CHALLENGE_BONUS
         lblScore.Text = "Score: 100"
@@ -2535,6 +2541,12 @@ Public Class Form1
                             CurrentDirection = Direction.Down
                         End If
 
+                    Case "Difficulty"
+                        Dim size As Integer = GRID_SIZE, saved As Integer = Score
+                        SetDifficulty([Enum].Parse(GetType(DifficultyLevel), parts(1)))
+                        GRID_SIZE = size
+                        Score = saved
+
                     Case "DailyChallenge"
                         DailyChallengeMode = Boolean.Parse(parts(1))
 
@@ -2564,6 +2576,9 @@ Public Class Form1
                 If Solution Is Nothing Then
                     ReDim Solution(GRID_SIZE - 1, GRID_SIZE - 1)
                 End If
+
+                If row < 0 OrElse col < 0 OrElse
+                    If(dir = Direction.Across, row >= GRID_SIZE OrElse col + word.Length > GRID_SIZE, col >= GRID_SIZE OrElse row + word.Length > GRID_SIZE) Then Continue For
 
                 If dir = Direction.Across Then
                     PlaceWordAcross(row, col, word)
@@ -2627,6 +2642,7 @@ Public Class Form1
         lblTimer.Text = "Time: " & minutes.ToString("00") & ":" & seconds.ToString("00")
         ' ElapsedSeconds keeps the saved value, so the clock carries on from where the game was
         ' saved rather than from zero.
+        PuzzleCompleted = False
         PuzzleTimer.Start()
 
         MessageBox.Show("Game resumed successfully.")
@@ -2734,6 +2750,7 @@ Public Class Form1
         IsUndoRedoOperation = True
 
         Cells(edit.Row, edit.Col).Text = edit.OldValue
+        Cells(edit.Row, edit.Col).Tag = edit.OldValue
 
         IsUndoRedoOperation = False
 
@@ -2751,6 +2768,7 @@ Public Class Form1
         IsUndoRedoOperation = True
 
         Cells(edit.Row, edit.Col).Text = edit.NewValue
+        Cells(edit.Row, edit.Col).Tag = edit.NewValue
 
         IsUndoRedoOperation = False
 

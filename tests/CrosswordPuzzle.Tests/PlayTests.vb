@@ -44,6 +44,8 @@ Public Class PlayTests
             Dim word = FirstAcross(game)
             Dim answer = game.Words.First(Function(w) w.Direction = Direction.Across).Word.Word
             Dim start = game.Score
+            ' The key is let go in the next cell, which already holds a letter: the cursor stays there.
+            game.Cell(word(1)).Text = answer(1)
             game.SelectCell(word(0))
             game.Type(Char.ToLower(answer(0)))
             Assert.Equal(answer(0).ToString(), game.Cell(word(0)).Text)
@@ -136,6 +138,10 @@ Public Class PlayTests
                          "High Score: 150" & Environment.NewLine &
                          "Hints Used: 0" & Environment.NewLine &
                          "Star Rating: ★★★★☆", game.Shown.Last())
+            Dim shown = game.Shown.Count
+            game.Click("btnCheck")
+            Assert.Equal(150, game.Score)
+            Assert.Equal(shown, game.Shown.Count)
             Assert.Equal({"Speedy|" & time}, File.ReadAllLines(game.InFolder("besttimes.txt")))
             ' One completed puzzle is one game played and one won.
             Assert.Equal({"Tester|1|1|150|150|" & time & "|0|1|0|0|0"}, File.ReadAllLines(game.InFolder("profiles.txt")))
@@ -267,6 +273,18 @@ Public Class PlayTests
             game.Run("Cell_KeyDown", cell, New KeyEventArgs(Keys.Control Or Keys.Y))
             Assert.Equal(wrong, cell.Text)
             Assert.Equal(76, game.Score)
+
+            ' Undone with Ctrl+Z in the cell, then typed over: undo goes back to the undone text.
+            game.SelectCell(word(0))
+            game.Run("Cell_KeyDown", cell, New KeyEventArgs(Keys.Control Or Keys.Z))
+            game.Type(answer(0))
+            game.Run("Cell_KeyDown", cell, New KeyEventArgs(Keys.Control Or Keys.Z))
+            Assert.Equal("", cell.Text)
+
+            ' A new puzzle starts with no history.
+            game.Click("btnRandomPuzzle")
+            game.Click("btnRedo")
+            Assert.True(game.Cells.Cast(Of TextBox)().All(Function(c) c Is Nothing OrElse c.Text = ""))
         End Using
     End Sub
 

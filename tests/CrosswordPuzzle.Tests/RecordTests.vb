@@ -9,6 +9,8 @@ D|0|0|COW|Farm animal
 D|0|2|TEN|Number after nine|General
 A|2|0|WAN|Pale|Colours
 A|4|0|ELEPHANT|Largest land animal|Animals
+A|4|3|DOG|Runs off the edge
+D|5|1|OX|Starts below the grid
 short|line
 "
     Shared ReadOnly MiniClues As String() = {"=== ACROSS ===", "1. [Animals] Pet that purrs", "3. [Colours] Pale", "",
@@ -25,7 +27,8 @@ short|line
             game.Click("btnHint")
             game.Answers.Enqueue(game.InFolder("mini.txt"))
             game.Click("btnLoadPuzzle")
-            Assert.Equal({"Open", "Skipped word 'ELEPHANT' because it exceeds grid size.", "Puzzle loaded."}, game.Shown.Skip(3))
+            Assert.Equal({"Open", "Skipped word 'ELEPHANT' because it exceeds grid size.", "Skipped word 'DOG' because it exceeds grid size.",
+                          "Skipped word 'OX' because it exceeds grid size.", "Puzzle loaded."}, game.Shown.Skip(3))
             Assert.Equal(5, game.Cells.GetLength(0))
             Assert.Equal("CAT##|O#E##|WAN##|#####|#####", String.Join("|", Enumerable.Range(0, 5).Select(
                 Function(r) String.Concat(Enumerable.Range(0, 5).Select(Function(c) game.Solution(r, c))))))
@@ -62,6 +65,10 @@ short|line
     <Fact>
     Public Sub BuiltPuzzleCanBePlayedAndCompleted()
         Using game As New Game()
+            ' A puzzle completed before building stops the clock and closes that puzzle.
+            game.FillSolution()
+            game.Answers.Enqueue(Nothing)
+            game.Click("btnCheck")
             game.Click("BtnBuilderMode")
             Assert.Equal("Crossword Builder Mode Enabled" & Environment.NewLine & "Click a starting cell and add words.", game.Shown.Last())
             Assert.True(game.Cells.Cast(Of TextBox)().All(Function(c) c IsNot Nothing AndAlso c.Text = ""))
@@ -142,7 +149,14 @@ short|line
                          saved.Take(10))
             Assert.Equal("[BOARD]", saved(11 + game.Words.Count))
 
+            ' A word that runs off the grid is left out.
+            File.WriteAllLines(game.InFolder("game.txt"), saved.Take(10 + game.Words.Count).Concat({"A|14|13|DOG|Off the edge|General"}).Concat(saved.Skip(10 + game.Words.Count)))
+
+            ' A puzzle completed before the load stopped the clock.
             game.Field(Of ComboBox)("_cmbDifficulty").SelectedIndex = 0
+            game.FillSolution()
+            game.Answers.Enqueue(Nothing)
+            game.Click("btnCheck")
             game.Answers.Enqueue(game.InFolder("game.txt"))
             game.Click("btnLoadGame")
             Assert.Equal("Game resumed successfully.", game.Shown.Last())
@@ -151,6 +165,8 @@ short|line
             Assert.Equal(1, game.Field(Of Integer)("HintsUsed"))
             Assert.StartsWith("Time: 01:0", game.Label("lblTimer"))
             Assert.Equal(clues, game.Clues)
+            game.WaitFor(Function() game.Field(Of Integer)("ElapsedSeconds") > 65, 5)
+            Assert.True(game.Field(Of Integer)("ElapsedSeconds") > 65)
         End Using
     End Sub
 
@@ -178,6 +194,10 @@ short|line
     <Fact>
     Public Sub DailyChallengePaysItsBonusOnceADay()
         Using game As New Game()
+            ' A puzzle completed before the challenge stops the clock and closes that puzzle.
+            game.FillSolution()
+            game.Answers.Enqueue(Nothing)
+            game.Click("btnCheck")
             Dim watch = Stopwatch.StartNew()
             game.Click("btnDailyChallenge")
             Assert.Equal("Daily Challenge Started!" & Environment.NewLine & "Complete the puzzle within 15 minutes.", game.Shown.Last())
