@@ -311,7 +311,7 @@ Public Class Form1
                 Else
                     Dim number As New Label
                     number.AutoSize = False
-                    number.Width = WORD_HINT_PENALTY
+                    number.Width = 20
                     number.Height = 9
                     number.Left = 1
                     number.Top = 1
@@ -330,7 +330,7 @@ Public Class Form1
                     txt.Width = cellSize - 4
                     txt.Height = cellSize - 4
                     txt.Left = 1
-                    txt.Top = CORRECT_WORD_POINTS
+                    txt.Top = 10
                     txt.TextAlign = HorizontalAlignment.Center
                     txt.Font = New Font("Arial", 14, FontStyle.Bold)
                     txt.BackColor = Color.White
