@@ -1280,7 +1280,7 @@ Public Class Form1
 
             If ofd.ShowDialog() = DialogResult.OK Then
                 LoadPuzzleFromFile(ofd.FileName)
-                Score = DAILY_CHALLENGE_BONUS
+                Score = 100
                 HintsUsed = 0
                 StartPuzzleTimer()
                 lblScore.Text = "Score: 100"
@@ -1719,7 +1719,7 @@ Public Class Form1
 
             LoadPuzzleFromFile(ofd.FileName)
 
-            Score = DAILY_CHALLENGE_BONUS
+            Score = 100
             HintsUsed = 0
             lblScore.Text = "Score: 100"
 
@@ -1988,7 +1988,7 @@ Public Class Form1
         GenerateDailyChallengePuzzle()
         StartPuzzleTimer()
 
-        Score = DAILY_CHALLENGE_BONUS
+        Score = 100
         lblScore.Text = "Score: 100"
 
         MessageBox.Show(
