@@ -86,7 +86,7 @@ Public Class Form1
 
     Dim DailyChallengeMode As Boolean = False
     Dim DailyChallengeTimer As New Timer
-    Dim DailyChallengeSecondsRemaining As Integer = 15 * 60
+    Dim DailyChallengeSecondsRemaining As Integer = DAILY_CHALLENGE_TIME
 
     Const DAILY_CHALLENGE_TIME As Integer = 15 * 60
     Const DAILY_CHALLENGE_BONUS As Integer = 100
