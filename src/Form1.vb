@@ -2081,20 +2081,20 @@ Public Class Form1
     End Sub
 
     Private Sub LoginPlayer()
-        Name = InputBox("Enter your name:", "Player Login", "Player")
-        If Name.Trim() = "" Then Exit Sub
+        Dim playerName As String = InputBox("Enter your name:", "Player Login", "Player")
+        If playerName.Trim() = "" Then Exit Sub
 
         ' Names match without regard to case, so among names that differ only in case the first
         ' profile in file order wins.
         CurrentPlayer =
-            Profiles.FirstOrDefault(Function(x) x.UserName.ToUpper() = Name.ToUpper())
+            Profiles.FirstOrDefault(Function(x) x.UserName.ToUpper() = playerName.ToUpper())
 
         If CurrentPlayer Is Nothing Then
-            CurrentPlayer = New PlayerProfile With {.UserName = Name}
+            CurrentPlayer = New PlayerProfile With {.UserName = playerName}
 
             Profiles.Add(CurrentPlayer)
 
-            MessageBox.Show("New Profile Created: " & Name)
+            MessageBox.Show("New Profile Created: " & playerName)
         End If
 
         lblPlayer.Text = "Player: " & CurrentPlayer.UserName
