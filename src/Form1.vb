@@ -645,13 +645,11 @@ Public Class Form1
             Exit Sub
         End If
 
-        Dim currentCell As TextBox = SelectedCell
-
         Dim row As Integer = -1, col As Integer = -1
 
         For r As Integer = 0 To GRID_SIZE - 1
             For c As Integer = 0 To GRID_SIZE - 1
-                If Cells(r, c) Is currentCell Then
+                If Cells(r, c) Is SelectedCell Then
                     row = r
                     col = c
                     Exit For
